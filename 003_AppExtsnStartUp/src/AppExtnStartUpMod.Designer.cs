@@ -1,0 +1,83 @@
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
+using System;
+using System.CodeDom.Compiler;
+using System.IO;
+using System.Reflection;
+
+namespace AppExtsnStartUp
+{
+    [StandardModule()]
+    internal static class AppExtnStartUpMod
+    {
+        static object AppPath;
+        static bool NoFilePathFlag;
+        /// <summary>
+        /// Main entry point for the application.
+        /// </summary>
+        [STAThread()]
+        public static void Main()
+        {
+            if (Operators.CompareString(Interaction.Command(), "", false) == 0)
+            {
+            strMsg = "Can't find configuration file path." + "\n" +
+            "Check File Path & Try Again.";
+                Interaction.MsgBox(strMsg, MsgBoxStyle.Critical, "Runtime Error");
+            }
+            else
+            {
+                TransferFiles(Interaction.Command(), @"VirtualStore\Program Files", false);
+
+                string strTmpFld = @"C:\users\" + Environment.UserName + @"\AppData\Local\MelriBex";
+                if (System.IO.Directory.Exists(strTmpFld))
+                {
+                    string[] files = System.IO.Directory.GetFiles(strTmpFld, "*.*", System.IO.SearchOption.AllDirectories);
+                    foreach (var filePath in files)
+                    {
+                        System.IO.File.Delete(filePath);
+                    }
+                    System.IO.Directory.Delete(strTmpFld);
+                }
+
+                TransferFiles(Interaction.Command(), "MelriBex", AppFolderFlag: true);
+                if (NoFilePathFlag) return;
+                AppPath = Strings.Trim(Strings.Mid(
+                    Assembly.GetEntryAssembly().Location, 1,
+                    checked(Strings.InStrRev(Assembly.GetEntryAssembly().Location, @"\", -1, Microsoft.VisualBasic.CompareMethod.Text) - 1)));
+                strCMD = " \"AESGHTUYWMYZOQUSTUVSTXVZX\"";
+                AppPath = Operators.ConcatenateObject(AppPath, @"\AppExtsn.exe");
+                Interaction.Shell(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject(Operators.ConcatenateObject(Operators.ConcatenateObject('"', AppPath), '"'), ' '), strCMD)), Microsoft.VisualBasic.AppWinStyle.NormalFocus, false, -1);
+            }
+        }
+
+        public static string TransferFiles(string AppPath, string fldrspec, bool AppFolderFlag)
+        {
+            FileInfo fi;
+            string strTmpFld = "";
+            string strFileName = Strings.Mid(AppPath, Strings.InStrRev(AppPath, @"\", -1, Microsoft.VisualBasic.CompareMethod.Text), Strings.Len(AppPath));
+            string strCmtPath = AppPath + @"\AppConfig.dat";
+            if (AppFolderFlag)
+            {
+                fldrspec = @"C:\users\" + Environment.UserName + @"\AppData\Local\" + fldrspec;
+                if (!System.IO.Directory.Exists(fldrspec)) System.IO.Directory.CreateDirectory(fldrspec);
+            }
+            else
+            {
+                fldrspec = @"C:\users\" + Environment.UserName + @"\AppData\Local\" + fldrspec + strFileName;
+                if (System.IO.Directory.Exists(fldrspec)) System.IO.Directory.Delete(fldrspec);
+                return null;
+            }
+            strTmpFld = fldrspec + @"\AppConfig.tmp";
+            fi = new FileInfo(strTmpFld);
+            if (!fi.Exists & System.IO.Directory.Exists(fldrspec))
+            {
+                var SourceFile = new FileInfo(strCmtPath);
+                if (AppFolderFlag)
+                    SourceFile.CopyTo(fldrspec + @"\AppConfig.tmp", overwrite: true);
+            }
+            return strTmpFld;
+        }
+        static string strCMD;
+        static string strMsg;
+    }
+}
