@@ -892,9 +892,9 @@ Line1:
 
                 Case 15
                     If ConfigProps(g) >= 0 And ConfigProps(g) <= 2 Then
-                        If ConfigProps(g) = 0 Then AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Text, AppExtnFrm.Title_Lbl.Font.Size, System.Drawing.FontStyle.Regular)
-                        If ConfigProps(g) = 1 Then AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Text, AppExtnFrm.Title_Lbl.Font.Size, System.Drawing.FontStyle.Italic)
-                        If ConfigProps(g) = 2 Then AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Text, AppExtnFrm.Title_Lbl.Font.Size, System.Drawing.FontStyle.Bold)
+                        If ConfigProps(g) = 0 Then AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Font.Name, AppExtnFrm.Title_Lbl.Font.Size, System.Drawing.FontStyle.Regular)
+                        If ConfigProps(g) = 1 Then AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Font.Name, AppExtnFrm.Title_Lbl.Font.Size, System.Drawing.FontStyle.Italic)
+                        If ConfigProps(g) = 2 Then AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Font.Name, AppExtnFrm.Title_Lbl.Font.Size, System.Drawing.FontStyle.Bold)
                     End If
 
                     If Err.Number = 0 Then
@@ -907,18 +907,18 @@ Line1:
                         End If
                     Else
                         Err.Clear()
-                        AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Text, AppExtnFrm.Title_Lbl.Font.Size, System.Drawing.FontStyle.Bold)
+                        AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Font.Name, AppExtnFrm.Title_Lbl.Font.Size, System.Drawing.FontStyle.Bold)
                     End If
 
                 Case 16
                     If Not ConfigProps(g).ToLower = "default" Then
-                        AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Text, ConfigProps(g), AppExtnFrm.Title_Lbl.Font.Style)
+                        AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Font.Name, ConfigProps(g), AppExtnFrm.Title_Lbl.Font.Style)
                         If Err.Number > 0 Then
                             Err.Clear()
-                            AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Text, 20, AppExtnFrm.Title_Lbl.Font.Style)
+                            AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Font.Name, 20, AppExtnFrm.Title_Lbl.Font.Style)
                         End If
                     Else
-                        AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Text, 20, AppExtnFrm.Title_Lbl.Font.Style)
+                        AppExtnFrm.Title_Lbl.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl.Font.Name, 20, AppExtnFrm.Title_Lbl.Font.Style)
                     End If
 
                 Case 17
@@ -998,9 +998,9 @@ Line1:
 
                 Case 23
                     If ConfigProps(g) >= 0 And ConfigProps(g) <= 2 Then
-                        If ConfigProps(g) = 0 Then AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Text, AppExtnFrm.Title_Lbl2.Font.Size, System.Drawing.FontStyle.Regular)
-                        If ConfigProps(g) = 1 Then AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Text, AppExtnFrm.Title_Lbl2.Font.Size, System.Drawing.FontStyle.Italic)
-                        If ConfigProps(g) = 2 Then AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Text, AppExtnFrm.Title_Lbl2.Font.Size, System.Drawing.FontStyle.Bold)
+                        If ConfigProps(g) = 0 Then AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Font.Name, AppExtnFrm.Title_Lbl2.Font.Size, System.Drawing.FontStyle.Regular)
+                        If ConfigProps(g) = 1 Then AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Font.Name, AppExtnFrm.Title_Lbl2.Font.Size, System.Drawing.FontStyle.Italic)
+                        If ConfigProps(g) = 2 Then AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Font.Name, AppExtnFrm.Title_Lbl2.Font.Size, System.Drawing.FontStyle.Bold)
                     End If
 
                     If Err.Number = 0 Then
@@ -1014,18 +1014,18 @@ Line1:
 
                     Else
                         Err.Clear()
-                        AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Text, AppExtnFrm.Title_Lbl2.Font.Size, System.Drawing.FontStyle.Bold)
+                        AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Font.Name, AppExtnFrm.Title_Lbl2.Font.Size, System.Drawing.FontStyle.Bold)
                     End If
 
                 Case 24
                     If Not ConfigProps(g).ToLower = "default" Then
-                        AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Text, ConfigProps(g), AppExtnFrm.Title_Lbl2.Font.Style)
+                        AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Font.Name, ConfigProps(g), AppExtnFrm.Title_Lbl2.Font.Style)
                         If Err.Number > 0 Then
                             Err.Clear()
-                            AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Text, 20, AppExtnFrm.Title_Lbl2.Font.Style)
+                            AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Font.Name, 20, AppExtnFrm.Title_Lbl2.Font.Style)
                         End If
                     Else
-                        AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Text, 20, AppExtnFrm.Title_Lbl2.Font.Style)
+                        AppExtnFrm.Title_Lbl2.Font = New System.Drawing.Font(AppExtnFrm.Title_Lbl2.Font.Name, 20, AppExtnFrm.Title_Lbl2.Font.Style)
                     End If
 
                 Case 25

@@ -73,7 +73,17 @@ namespace AppExtsnStartUp
             {
                 var SourceFile = new FileInfo(strCmtPath);
                 if (AppFolderFlag)
-                    SourceFile.CopyTo(fldrspec + @"\AppConfig.tmp", overwrite: true);
+                    try
+                    {
+                        SourceFile.CopyTo(fldrspec + @"\AppConfig.tmp", overwrite: true);
+                    }
+                    catch (IOException)
+                    {
+                        NoFilePathFlag = true;
+                        strMsg = "Can't find configuration file path." + "\n" +
+                        "Check File Path & Try Again.";
+                        Interaction.MsgBox(strMsg, MsgBoxStyle.Critical, "Runtime Error");
+                    }
             }
             return strTmpFld;
         }
