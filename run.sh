@@ -9,11 +9,11 @@
 #   ./run.sh uninstall [tool]   the uninstaller's window, or UninstallDev <tool>
 set -eu
 top=$(cd "$(dirname "$0")" && pwd)
-R="$top/run"
+R="${RUN:-$top/run}"
 Inst='C:\Program Files\MelriBex\AppExtension'
 App="$R/C:/Program Files/MelriBex/AppExtension"
 [ -n "${DISPLAY:-}" ] || exec xvfb-run -a "$0" "$@"
-H=$HOME
+export H="${H:-$HOME}"
 export MONO_IOMAP=all HOME="$R/home" PATH="$R/System32:$PATH"
 cd "$R" 2>/dev/null || true
 
@@ -22,7 +22,12 @@ build() { HOME="$H" dotnet build "$top/AppExtension.slnx" -v q -nologo; }
 
 case "${1:-}" in
 test)
-    build
+    # The tests get a run folder and a registry of their own.
+    [ -n "${RUN:-}" ] || RUN=$(mktemp -d) exec "$top/run.sh" test
+    "$top/run.sh" install
+    cp -r "$H/.nuget/packages/nunit.consolerunner/3.16.3/tools/." "$App/"
+    ln -s "$App"/nunit.engine*.dll "$App"/testcentric*.dll "$R/"
+    export RUN
     "$top/tests/run-tests.sh" ;;
 install)
     build
@@ -58,5 +63,5 @@ lookup)
 uninstall)
     run UninstallDev.exe ${2:-} ;;
 *)
-    sed -n '2,9p' "$0"; exit 2 ;;
+    sed -n 2,9p "$top/run.sh"; exit 2 ;;
 esac

@@ -1,0 +1,16 @@
+#!/usr/bin/env bash
+# Runs every test project with NUnit's console runner under Mono, from the install folder of the
+# run folder that `run.sh test` lays out, so the programs' own path handling sees a Windows path.
+set -u
+top=$(cd "$(dirname "$0")/.." && pwd)
+passed=0 failed=0
+for dll in "$top"/tests/*/bin/Debug/*.Tests.dll; do
+    xml="$RUN/$(basename "$dll" .dll).xml"
+    MONO_PATH=$(dirname "$dll") mono 'C:\Program Files\MelriBex\AppExtension\nunit3-console.exe' --inprocess --domain=None --noheader \
+        --result="$xml" "$dll"
+    p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+    f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+    passed=$((passed + ${p:-0})) failed=$((failed + ${f:-1}))
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ] && [ "$passed" -gt 0 ]
