@@ -6,12 +6,14 @@ Module TestHelpers
     Public ReadOnly RunDir As String = Environment.GetEnvironmentVariable("RUN")
     Public ReadOnly InstDir As String = RunDir & "/C:/Program Files/MelriBex/AppExtension"
 
-    'Starts a program of the install folder as a shortcut does: mono "C:\Program Files\...\exe" args.
+    'Starts a program of the install folder (or another) as a shortcut does: mono "C:\...\exe" args.
     '(Mono splits the arguments as a Unix shell does, where a backslash escapes.)
-    Function StartProgram(Exe As String, Args As String) As Process
-        Dim psi As New ProcessStartInfo("mono", """C:\Program Files\MelriBex\AppExtension\" & Exe & """ " & Replace(Args, "\", "\\"))
+    Function StartProgram(Exe As String, Args As String, Optional Folder As String = "C:\Program Files\MelriBex\AppExtension",
+                          Optional Home As String = Nothing) As Process
+        Dim psi As New ProcessStartInfo("mono", """" & Folder & "\" & Exe & """ " & Replace(Args, "\", "\\"))
         psi.UseShellExecute = False
         psi.WorkingDirectory = RunDir
+        If Home IsNot Nothing Then psi.EnvironmentVariables("HOME") = Home
         Return Process.Start(psi)
     End Function
 

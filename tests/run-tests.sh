@@ -5,8 +5,11 @@ set -u
 top=$(cd "$(dirname "$0")/.." && pwd)
 passed=0 failed=0
 for dll in "$top"/tests/*/bin/Debug/*.Tests.dll; do
-    xml="$RUN/$(basename "$dll" .dll).xml"
-    MONO_PATH=$(dirname "$dll") mono 'C:\Program Files\MelriBex\AppExtension\nunit3-console.exe' --inprocess --domain=None --noheader \
+    name=$(basename "$dll" .dll)
+    xml="$RUN/$name.xml"
+    # Each test project starts from the installed registry, in a HOME of its own.
+    cp -r "$RUN/home" "$RUN/$name"
+    HOME="$RUN/$name" MONO_PATH=$(dirname "$dll") mono 'C:\Program Files\MelriBex\AppExtension\nunit3-console.exe' --inprocess --domain=None --noheader \
         --result="$xml" "$dll"
     p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
     f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)

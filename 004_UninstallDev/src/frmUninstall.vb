@@ -12,7 +12,7 @@ Public Class frmUninstall
     End Sub
 
     'Fill the list from the installed Software\MelriBex keys.
-    Private Sub GetAppList()
+    Friend Sub GetAppList()
         AppList.Items.Clear()
         DelRegKey(True, False, True)
         If AppList.Items.Count > 0 Then
