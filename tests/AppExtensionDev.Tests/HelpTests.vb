@@ -45,7 +45,7 @@ Public Class HelpTests
         Try
             Pick("About")
             Assert.That(My.MyProject.Forms.FrmAbout.Visible, [Is].True)
-            My.MyProject.Forms.FrmAbout.Close()
+            App_Extension_Dev.My.MyProject.Forms.FrmAbout.Close()
 
             Assert.That(Recorded(Sub() Pick("Website")), Does.Contain("btext.exe false"))
             Assert.That(Recorded(Sub() Pick("Local")), Does.Contain("opened App ExtensionHelp.rtf"))
@@ -60,7 +60,7 @@ Public Class HelpTests
     Public Sub HelpLabels_OpenAboutAndTheWebsite()
         ClickLabel(AppExtnFrm, "AboutHelp_Lbl0_Click")
         Assert.That(My.MyProject.Forms.FrmAbout.Visible, [Is].True)
-        My.MyProject.Forms.FrmAbout.Close()
+        App_Extension_Dev.My.MyProject.Forms.FrmAbout.Close()
 
         Assert.That(Recorded(Sub() ClickLabel(AppExtnFrm, "AboutHelp_Lbl1_Click")), Does.Contain("btext.exe false"))
     End Sub
@@ -114,7 +114,7 @@ Public Class HelpTests
     <Test>
     Public Sub AboutDialog_InTrial_OffersActivateLicense_WhichTheDemoRefuses()
         About("FrmAbout")
-        Dim Form As FrmAbout = My.MyProject.Forms.FrmAbout
+        Dim Form As FrmAbout = App_Extension_Dev.My.MyProject.Forms.FrmAbout
         Try
             Assert.That(Form.AboutLbl.Text, Does.StartWith("Copyright (c) 2019-2025 by Jordan P. Sample"))
             Assert.That(Form.KeyLbl0.Text, [Is].EqualTo("30 Day Trial Period - Application Extension"))
