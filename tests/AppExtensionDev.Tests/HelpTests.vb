@@ -44,7 +44,7 @@ Public Class HelpTests
         AddDocument("App ExtensionHelp.rtf")
         Try
             Pick("About")
-            Assert.That(My.MyProject.Forms.FrmAbout.Visible, [Is].True)
+            Assert.That(App_Extension_Dev.My.MyProject.Forms.FrmAbout.Visible, [Is].True)
             App_Extension_Dev.My.MyProject.Forms.FrmAbout.Close()
 
             Assert.That(Recorded(Sub() Pick("Website")), Does.Contain("btext.exe false"))
@@ -59,7 +59,7 @@ Public Class HelpTests
     <Test>
     Public Sub HelpLabels_OpenAboutAndTheWebsite()
         ClickLabel(AppExtnFrm, "AboutHelp_Lbl0_Click")
-        Assert.That(My.MyProject.Forms.FrmAbout.Visible, [Is].True)
+        Assert.That(App_Extension_Dev.My.MyProject.Forms.FrmAbout.Visible, [Is].True)
         App_Extension_Dev.My.MyProject.Forms.FrmAbout.Close()
 
         Assert.That(Recorded(Sub() ClickLabel(AppExtnFrm, "AboutHelp_Lbl1_Click")), Does.Contain("btext.exe false"))
