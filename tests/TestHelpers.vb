@@ -17,10 +17,15 @@ Module TestHelpers
         Return Process.Start(psi)
     End Function
 
+    'Stops every run of a program that a test started (Mono names them by their whole Windows path).
+    Sub StopProgram(Exe As String)
+        Process.Start("pkill", "-f " & Exe).WaitForExit()
+    End Sub
+
     'Waits for a window of this title and answers it with the key (Return takes the default
     'button). The process ends with 0 once it has answered, and with 1 when no such window came.
     Function AnswerDialog(Title As String, Optional Key As String = "Return", Optional Seconds As Integer = 30) As Process
-        Return Process.Start("sh", "-c ""w=$(timeout " & Seconds & " xdotool search --sync --name '^" & Title &
+        Return Process.Start("sh", "-c ""w=$(timeout " & Seconds & " xdotool search --onlyvisible --sync --name '^" & Title &
                              "$' | head -1) && sleep 0.5 && xdotool windowfocus --sync $w key " & Key & """")
     End Function
 
@@ -31,7 +36,7 @@ Module TestHelpers
 
     'True when a window of this title shows within the seconds.
     Function WindowShown(Title As String, Seconds As Integer) As Boolean
-        Dim p As Process = Process.Start("sh", "-c ""timeout " & Seconds & " xdotool search --sync --name '^" & Title & "$' >/dev/null""")
+        Dim p As Process = Process.Start("sh", "-c ""timeout " & Seconds & " xdotool search --onlyvisible --sync --name '^" & Title & "$' >/dev/null""")
         p.WaitForExit()
         Return p.ExitCode = 0
     End Function

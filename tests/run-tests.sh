@@ -9,7 +9,7 @@ for dll in "$top"/tests/*/bin/Debug/*.Tests.dll; do
     xml="$RUN/$name.xml"
     # Each test project starts from the installed registry, in a HOME of its own.
     cp -r "$RUN/home" "$RUN/$name"
-    HOME="$RUN/$name" MONO_PATH=$(dirname "$dll") mono 'C:\Program Files\MelriBex\AppExtension\nunit3-console.exe' --inprocess --domain=None --noheader \
+    HOME="$RUN/$name" MONO_PATH=$(dirname "$dll") mono --debug 'C:\Program Files\MelriBex\AppExtension\nunit3-console.exe' --inprocess --domain=None --noheader \
         --result="$xml" "$dll"
     p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
     f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)

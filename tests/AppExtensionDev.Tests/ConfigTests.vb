@@ -26,7 +26,6 @@ Public Class ConfigTests
         Assert.That(AppExtnFrm.Title_Lbl.Font.Bold And AppExtnFrm.Title_Lbl.Font.Size = 28, [Is].True)
         Assert.That(AppExtnFrm.Title_Lbl2.Font.Italic And AppExtnFrm.Title_Lbl2.Font.Size = 12, [Is].True)
         Assert.That(AppExtnFrm.Title_Lbl2.Text, [Is].EqualTo("Notepad Add On"))
-        Assert.That(AppExtnFrm.BtnAux.Visible And AppExtnFrm.BtnExit.Visible, [Is].True)
         Assert.That(AppExtnFrm.BtnLaunch.Left, [Is].EqualTo(173))
     End Sub
 

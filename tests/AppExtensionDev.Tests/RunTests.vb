@@ -27,6 +27,7 @@ Public Class RunTests
     Public Sub StopTestApps()
         For Each p As Process In TestApps()
             p.Kill()
+            p.WaitForExit()
         Next
     End Sub
 

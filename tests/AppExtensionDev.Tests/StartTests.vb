@@ -11,12 +11,6 @@ Public Class StartTests
         Directory.CreateDirectory(RunDir & "/C:/users/" & Environment.UserName & "/AppData/Local/MelriBex")
     End Sub
 
-    Private Shared Sub StopAppExtsn()
-        For Each p As Process In Process.GetProcessesByName("AppExtsn")
-            p.Kill()
-        Next
-    End Sub
-
     <Test>
     Public Sub StartUp_ShowsTheWindowWithTheTrialDaysInItsCaption()
         ResetTempFolder()
@@ -26,7 +20,7 @@ Public Class StartTests
             Assert.That(WindowShown("30 Days Left In Trial - Application Extension - Add On", 120), [Is].True)
             Assert.That(WindowShown("Notepad Add On", 5), [Is].True)
         Finally
-            StopAppExtsn()
+            StopProgram("AppExtsn.exe")
         End Try
     End Sub
 
@@ -49,7 +43,7 @@ Public Class StartTests
             Assert.That(App.WaitForExit(60000), [Is].True)
         Finally
             File.WriteAllLines(Config, Saved)
-            StopAppExtsn()
+            StopProgram("AppExtsn.exe")
         End Try
     End Sub
 

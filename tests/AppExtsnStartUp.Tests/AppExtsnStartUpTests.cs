@@ -17,7 +17,7 @@ namespace AppExtsnStartUp.Tests
         // Answers the message box of this title with Return once it shows (xdotool, under Xvfb).
         static Process AnswerDialog(string title)
         {
-            return Process.Start("sh", "-c \"w=$(timeout 30 xdotool search --sync --name '^" + title +
+            return Process.Start("sh", "-c \"w=$(timeout 30 xdotool search --onlyvisible --sync --name '^" + title +
                 "$' | head -1) && sleep 0.5 && xdotool windowfocus --sync $w key Return\"");
         }
 

@@ -26,6 +26,11 @@ Public Class UninstallDevTests
         Next
     End Sub
 
+    <TearDown>
+    Public Sub StopUninstallDev()
+        StopProgram("UninstallDev.exe")
+    End Sub
+
     Private Shared Function Installed(Tool As String) As Boolean
         Return RegValue(Tool, Tool) IsNot Nothing
     End Function
@@ -35,7 +40,7 @@ Public Class UninstallDevTests
     End Sub
 
     Private Shared Sub ClickButton(Title As String)
-        XDo("sleep 1; xdotool search --name '^" & Title & "$' | head -1 | xargs -I{} xdotool mousemove --window {} 10 10 click 1")
+        XDo("sleep 1; xdotool search --onlyvisible --name '^" & Title & "$' | head -1 | xargs -I{} xdotool mousemove --window {} 10 10 click 1")
     End Sub
 
     Private Shared Function StartWindow() As Process
@@ -59,6 +64,7 @@ Public Class UninstallDevTests
         Assert.That(Form.AppList.Items, [Is].Empty)
         Assert.That(Form.AppList.Text, [Is].EqualTo("No Applications Installed"))
         Assert.That(Form.BtnUninstall.Enabled, [Is].False)
+        Form.Dispose()
     End Sub
 
     <Test>
@@ -87,9 +93,9 @@ Public Class UninstallDevTests
     <TestCase("Clear All Event Logs", "ClearAllEventLogs", "RegSR")>
     Public Sub Window_TakesTheToolOfTheTypedName(Typed As String, Removed As String, Kept As String)
         SetTools(Removed, Kept)
-        Dim App As Process = StartWindow()
+        StartWindow()
 
-        XDo("xdotool search --name '^MelriBex Uninstall$' | head -1 | xargs -I{} xdotool windowfocus --sync {} key ctrl+a BackSpace type '" & Typed & "'")
+        XDo("xdotool search --onlyvisible --name '^MelriBex Uninstall$' | head -1 | xargs -I{} xdotool windowfocus --sync {} key ctrl+a BackSpace type '" & Typed & "'")
         Dim Confirm As Process = AnswerDialog("Confirm Uninstall")
         Dim Done As Process = AnswerDialog("Uninstall Complete")
         ClickButton("&Uninstall")
@@ -98,7 +104,6 @@ Public Class UninstallDevTests
 
         Assert.That(Installed(Removed), [Is].False)
         Assert.That(Installed(Kept), [Is].True)
-        App.Kill()
     End Sub
 
     <Test>
