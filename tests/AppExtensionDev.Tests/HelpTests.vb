@@ -47,7 +47,7 @@ Public Class HelpTests
             Assert.That(App_Extension_Dev.My.MyProject.Forms.FrmAbout.Visible, [Is].True)
             App_Extension_Dev.My.MyProject.Forms.FrmAbout.Close()
 
-            Assert.That(Recorded(Sub() Pick("Website")), Does.Contain("btext.exe false"))
+            Assert.That(Recorded(Sub() Pick("Website")), Does.Contain("btext.exe false#&%!+_)(*&^%$#@!default!@#$%^&*()_+melribex.net"))
             Assert.That(Recorded(Sub() Pick("Local")), Does.Contain("opened App ExtensionHelp.rtf"))
             Assert.That(Recorded(Sub() Pick("License")), Does.Contain("lic.exe 0"))
             Assert.That(AppExtnFrm.AboutHelp_Lbl2.Text, [Is].EqualTo("Help"))
@@ -62,7 +62,7 @@ Public Class HelpTests
         Assert.That(App_Extension_Dev.My.MyProject.Forms.FrmAbout.Visible, [Is].True)
         App_Extension_Dev.My.MyProject.Forms.FrmAbout.Close()
 
-        Assert.That(Recorded(Sub() ClickLabel(AppExtnFrm, "AboutHelp_Lbl1_Click")), Does.Contain("btext.exe false"))
+        Assert.That(Recorded(Sub() ClickLabel(AppExtnFrm, "AboutHelp_Lbl1_Click")), Does.Contain("btext.exe false#&%!+_)(*&^%$#@!default!@#$%^&*()_+melribex.net"))
     End Sub
 
     <Test>
