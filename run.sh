@@ -25,7 +25,7 @@ test)
     # The tests get a run folder and a registry of their own.
     [ -n "${RUN:-}" ] || RUN=$(mktemp -d) exec "$top/run.sh" test
     "$top/run.sh" install
-    cp -r "$H/.nuget/packages/nunit.consolerunner/3.16.3/tools/." "$App/"
+    cp -r "${NUGET_PACKAGES:-$H/.nuget/packages}/nunit.consolerunner/3.16.3/tools/." "$App/"
     ln -s "$App"/nunit.engine*.dll "$App"/testcentric*.dll "$R/"
     export RUN
     "$top/tests/run-tests.sh" ;;
