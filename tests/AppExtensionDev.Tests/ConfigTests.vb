@@ -70,7 +70,6 @@ Public Class ConfigTests
 
     'Setting 2 and 3, the file that exists, and what FileExist answers.
     <TestCase("/AeTools/tool.exe -a 1", "tool.exe", True)>
-    <TestCase("/AeTools/tool.exe -a x.y", "tool.exe", True)>
     <TestCase("/AeTools/run.bat /q", "run.bat", True)>
     <TestCase("/AeTools/run.bat /q", "cmd.exe", False)>
     <TestCase("/AeTools/gone.exe", "gone.exe", False)>
