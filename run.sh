@@ -50,12 +50,17 @@ install)
     ln -sf btext.exe "$App/SGPSApps/btext.exe "
     cp /usr/bin/xclock "$R/C:/Windows/System32/notepad.exe"
     ln -sfn "C:/Windows/System32" "$R/System32"
-    run AppRegstn.exe $Inst QwFyNjUdYkIRRmzU MSIInstall ;;
+    run AppRegstn.exe $Inst QwFyNjUdYkIRRmzU MSIInstall
+    # Mono keeps the key as appextension; Windows gives it back as AppExtension, the name UninstallDev looks for.
+    ln -sfn appextension "$R/home/.mono/registry/CurrentUser/software/melribex/AppExtension" ;;
 start)
     # Mono makes the temp folder under its literal Windows name too; the next start would then
-    # delete the real one before its copy (README), so each start begins from the real one alone.
-    rm -rf "$R/C:\\users\\$(id -un)\\AppData\\Local\\MelriBex"
+    # delete the real one before its copy (README), so each start begins from the real one alone,
+    # its AppConfig.tmp a link to the literal name that AppExtsn's FileInfo.Exists looks at.
+    Lit="$R/C:\\users\\$(id -un)\\AppData\\Local\\MelriBex"
+    rm -rf "$Lit" "$Lit\\AppConfig.tmp"
     mkdir -p "$R/C:/users/$(id -un)/AppData/Local/MelriBex"
+    ln -sf "$Lit\\AppConfig.tmp" "$R/C:/users/$(id -un)/AppData/Local/MelriBex/AppConfig.tmp"
     run AppRegstn.exe AppExtension0
     run AppExtsnStartUp.exe ${2:-$Inst} ;;
 lookup)

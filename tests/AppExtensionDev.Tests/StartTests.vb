@@ -5,10 +5,13 @@ Public Class StartTests
 
     Private Shared ReadOnly Config As String = InstDir & "/AppConfig.dat"
 
-    'The temp folder as run.sh start leaves it (README: Mono makes it under its literal name too).
+    'The temp folder as run.sh start leaves it (README: Mono makes it under its literal name too,
+    'and the copy of AppConfig.tmp is linked to its literal name).
     Private Shared Sub ResetTempFolder()
-        Process.Start("rm", "-rf '" & RunDir & "/C:\users\" & Environment.UserName & "\AppData\Local\MelriBex'").WaitForExit()
+        Dim Literal As String = RunDir & "/C:\users\" & Environment.UserName & "\AppData\Local\MelriBex"
+        Process.Start("rm", "-rf '" & Literal & "' '" & Literal & "\AppConfig.tmp'").WaitForExit()
         Directory.CreateDirectory(RunDir & "/C:/users/" & Environment.UserName & "/AppData/Local/MelriBex")
+        Process.Start("ln", "-sf '" & Literal & "\AppConfig.tmp' '" & RunDir & "/C:/users/" & Environment.UserName & "/AppData/Local/MelriBex/AppConfig.tmp'").WaitForExit()
     End Sub
 
     <Test>

@@ -6,8 +6,8 @@ using NUnit.Framework;
 
 namespace AppExtsnStartUp.Tests
 {
-    // AppExtsnStartUp: the temp copy of the given folder's AppConfig.dat, and the two ways it stops
-    // with "Can't find configuration file path": no AppConfig.dat in the folder, no argument at all.
+    // AppExtsnStartUp: AppExtsn started with the given folder's AppConfig.dat, and the two ways it
+    // stops with "Can't find configuration file path": no AppConfig.dat in the folder, no argument at all.
     [TestFixture]
     public class AppExtsnStartUpTests
     {
@@ -31,15 +31,37 @@ namespace AppExtsnStartUp.Tests
             return @"C:\" + name;
         }
 
-        [Test]
-        public void TransferFiles_CopiesTheFoldersConfigIntoTheTempFolder()
+        // Runs a program of the install folder from the run folder, as run.sh does (Mono splits the
+        // arguments as a Unix shell does, where a backslash escapes).
+        static Process Run(string exe, string args)
         {
-            string folder = ConfigFolder("config-two", "0\ndefault\nsecond folder\n");
+            return Process.Start(new ProcessStartInfo("mono", "\"C:\\Program Files\\MelriBex\\AppExtension\\" + exe + "\" " + args)
+                { UseShellExecute = false, WorkingDirectory = RunDir });
+        }
 
-            string tmp = AppExtnStartUpMod.TransferFiles(folder, "MelriBex", true);
+        [Test]
+        public void Main_StartsAppExtsnWithTheFoldersConfig()
+        {
+            string[] config = File.ReadAllLines(RunDir + "/C:/Program Files/MelriBex/AppExtension/AppConfig.dat");
+            config[9] = "Second Config";
+            string folder = ConfigFolder("config-two", string.Join("\n", config));
+            // The temp folder as run.sh start lays it out (README).
+            string literal = RunDir + @"/C:\users\" + Environment.UserName + @"\AppData\Local\MelriBex";
+            Process.Start("rm", "-rf '" + literal + "' '" + literal + @"\AppConfig.tmp'").WaitForExit();
+            Process.Start("ln", "-sf '" + literal + @"\AppConfig.tmp' '" + TempDir + "/AppConfig.tmp'").WaitForExit();
+            Run("AppRegstn.exe", "AppExtension0").WaitForExit();
+            try
+            {
+                Run("AppExtsnStartUp.exe", folder.Replace(@"\", @"\\")).WaitForExit();
 
-            Assert.That(tmp, Is.EqualTo(@"C:\users\" + Environment.UserName + @"\AppData\Local\MelriBex\AppConfig.tmp"));
-            Assert.That(File.ReadAllText(TempDir + "/AppConfig.tmp"), Is.EqualTo("0\ndefault\nsecond folder\n"));
+                Process shown = Process.Start("sh", "-c \"timeout 120 xdotool search --onlyvisible --sync --name '^30 Days Left In Trial - Second Config - Add On$'\"");
+                shown.WaitForExit();
+                Assert.That(shown.ExitCode, Is.EqualTo(0), "no window with the folder's caption");
+            }
+            finally
+            {
+                Process.Start("pkill", "-f AppExtsn.exe").WaitForExit();
+            }
         }
 
         [Test]
@@ -62,8 +84,7 @@ namespace AppExtsnStartUp.Tests
         {
             Process dialog = AnswerDialog("Runtime Error");
 
-            Process p = Process.Start(new ProcessStartInfo("mono", "\"C:\\Program Files\\MelriBex\\AppExtension\\AppExtsnStartUp.exe\"")
-                { UseShellExecute = false, WorkingDirectory = RunDir });
+            Process p = Run("AppExtsnStartUp.exe", "");
 
             dialog.WaitForExit();
             Assert.That(dialog.ExitCode, Is.EqualTo(0), "no Runtime Error message");
