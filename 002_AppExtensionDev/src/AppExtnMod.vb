@@ -624,12 +624,12 @@ Line1:
 
                             Dim fi As New IO.FileInfo(AppPath)
                             If fi.Exists Then
-                                AppExtn0.BtnLaunch.Enabled = True
+                                AppExtnFrm.BtnLaunch.Enabled = True
                             Else
                                 ' The capitalised "Default" still matches the lower-cased
                                 ' "default" tests elsewhere.
                                 ConfigProps(2) = "Default"
-                                AppExtn0.BtnLaunch.Enabled = False
+                                AppExtnFrm.BtnLaunch.Enabled = False
                             End If
                         End If
                     End If
@@ -968,6 +968,7 @@ Line1:
                             AppExtnFrm.Title_Lbl.Visible = ConfigProps(g)
                         End If
                         If Err.Number > 0 Then
+                            Err.Clear()
                             ConfigProps(20) = "default"
                             AppExtnFrm.Title_Lbl.Enabled = True
                             AppExtnFrm.Title_Lbl.Visible = True
@@ -1517,14 +1518,14 @@ Line1:
         Dim di As New FileInfo(AppPath & "\Docs\" & FileName & ".pdf")
         If di.Exists Then
             Dim retValue = Nothing
-            ' The PDF opens only when that per-user registry value exists. Otherwise the method
-            ' returns without trying the .rtf or .txt and without a message.
+            ' The PDF opens only when that per-user registry value exists. Otherwise the .rtf and
+            ' .txt are tried.
             retValue = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Explorer\FileExts\.pdf\OpenWithList", "b", retValue)
             If retValue IsNot Nothing Then
                 Process.Start(AppPath & "\Docs\" & FileName & ".pdf")
+                di = Nothing
+                Exit Sub
             End If
-            di = Nothing
-            Exit Sub
         Else
             di = Nothing
             Err.Clear()
@@ -1910,9 +1911,11 @@ Line1:
             StopProcessId(ConfigProps(3))
         End If
 
-        ' Any process named powershell is stopped, not only the ones this module started.
+        ' Only the PowerShell consoles that AppShellStartupRev1 started are stopped.
         If ConfigProps(52).ToLower = "ps" Or GetAux Then
-            StopProcess("powershell")
+            For Each PSProc As Process In Process.GetProcessesByName("powershell")
+                If PSProcIds.Contains(PSProc.Id) Then PSProc.Kill()
+            Next
         End If
     End Sub
 

@@ -39,6 +39,7 @@ Public Class FrmAE
         End If
 
         'handles bad icon
+        On Error Resume Next
         If ConfigProps(1).ToLower <> "default" Then
             Dim myfile As New FileInfo(ConfigProps(1).ToString)
             If myfile.Exists Then

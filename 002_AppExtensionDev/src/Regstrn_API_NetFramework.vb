@@ -25,6 +25,7 @@ Module Regstrn_API_NetFramework
     Public RegApp As String             'Accessed in many other modules
 
     Public NoRegFlag As Boolean
+    Public PSProcIds As New List(Of Integer)   'PowerShell consoles started by AppShellStartupRev1.
     Public MissApps As String
 
     Public Sub AppShellStartupRev1(ByVal AppFlag As Boolean, ByVal AppPath As String, ByVal myArgs As String, ByVal cCmd As String, ByVal cHide As AppWinStyle)
@@ -106,7 +107,7 @@ Module Regstrn_API_NetFramework
                 ' Check if a space exists in the Appath.  If a space exists: add quotes "" around the path
                 ' Add escape char single quote ' and double quotes ""
                 If InStr(1, AppPath.ToLower, " ") > 0 Then AppPath = CheckObjShellspaces(AppPath)
-                If InStr(1, strExpression1, " ") > 0 Then strExpression1 = CheckObjShellspaces(AppPath)
+                If InStr(1, strExpression1, " ") > 0 Then strExpression1 = CheckObjShellspaces(strExpression1)
 
                 If myArgs <> "" Then strExpression1 = """" & strExpression1 & """ " & """" & myArgs & """" Else strExpression1 = """" & strExpression1 & """"
 
@@ -117,7 +118,7 @@ Module Regstrn_API_NetFramework
                 Else
                     cnsBiz = "C:\Windows\System32\WindowsPowerShell\v1.0\powershell.exe -sta -noProfile -NonInteractive  -nologo -ExecutionPolicy Unrestricted -command " & AppPath
                 End If
-                Shell(cnsBiz, cHide, False, -1)
+                PSProcIds.Add(Shell(cnsBiz, cHide, False, -1))
             End If
             '
         Else

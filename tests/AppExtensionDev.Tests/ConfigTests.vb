@@ -16,7 +16,7 @@ Public Class ConfigTests
 
     <Test>
     Public Sub SetConfigProps_AppliesTheSettingsToTheWindow()
-        LoadConfig(14, "DejaVu Serif")
+        LoadConfig(14, "DejaVu Serif", 22, "DejaVu Sans Mono")
         SetConfigProps()
 
         Assert.That(AppExtnFrm.Text, [Is].EqualTo("Application Extension"))
@@ -24,6 +24,7 @@ Public Class ConfigTests
         Assert.That(AppExtnFrm.Title_Lbl.Text, [Is].EqualTo("Application" & vbLf & "Extension"))
         Assert.That(AppExtnFrm.Title_Lbl.Font.Name, [Is].EqualTo("DejaVu Serif"))
         Assert.That(AppExtnFrm.Title_Lbl.Font.Bold And AppExtnFrm.Title_Lbl.Font.Size = 28, [Is].True)
+        Assert.That(AppExtnFrm.Title_Lbl2.Font.Name, [Is].EqualTo("DejaVu Sans Mono"))
         Assert.That(AppExtnFrm.Title_Lbl2.Font.Italic And AppExtnFrm.Title_Lbl2.Font.Size = 12, [Is].True)
         Assert.That(AppExtnFrm.Title_Lbl2.Text, [Is].EqualTo("Notepad Add On"))
         Assert.That(AppExtnFrm.BtnLaunch.Left, [Is].EqualTo(173))

@@ -85,7 +85,7 @@ Public Class HelpTests
             AddDocument("OrderTest" & Ext)
         Next
         InfoIndex = 2
-        Assert.That(Recorded(Sub() HelpFile("OrderTest")), [Is].Empty)
+        Assert.That(Recorded(Sub() HelpFile("OrderTest")), Does.Contain("opened OrderTest.rtf"))
         Microsoft.Win32.Registry.SetValue(PdfHandler, "b", "AcroRd32.exe")
         Assert.That(Recorded(Sub() HelpFile("OrderTest")), Does.Contain("opened OrderTest.pdf"))
         File.Delete(InstDir & "/Docs/OrderTest.pdf")

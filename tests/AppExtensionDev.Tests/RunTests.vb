@@ -1,4 +1,5 @@
 Imports App_Extension_Dev.AppExtnMod
+Imports App_Extension_Dev
 
 'Run, Aux and Exit (jobs 5, 6, 7) through the module's own code, with AeTestApp.exe (the Notepad
 'stand-in under another name) as the configured program.
@@ -106,9 +107,14 @@ Public Class RunTests
         Assert.That(TestApps().Length, [Is].EqualTo(2))
     End Sub
 
+    'With the ps interface, Exit stops the PowerShell consoles that the module started and no other.
     <Test>
-    Public Sub Exit_StopsTheLaunchedInstanceOnly_AndRemovesTheTempFolder()
+    Public Sub Exit_StopsTheLaunchedInstanceAndItsPowerShellOnly_AndRemovesTheTempFolder()
         Process.Start(TestApp)
+        File.Copy(TestApp, RunDir & "/powershell.exe", True)
+        Dim OtherPS As Process = Process.Start(RunDir & "/powershell.exe")
+        Dim OwnPS As Process = Process.Start(RunDir & "/powershell.exe")
+        Regstrn_API_NetFramework.PSProcIds.Add(OwnPS.Id)
         System.Threading.Thread.Sleep(1000)
         Dim Other As Process = TestApps().Single()
         Dim Saved As String = SetSGPath
@@ -117,6 +123,7 @@ Public Class RunTests
         File.WriteAllText(SetSGPath & "/AppConfig.tmp", "")
         Try
             ConfigProps(50) = True
+            ConfigProps(52) = "ps"
             SaveActProcess = Process.Start(TestApp).Id
             System.Threading.Thread.Sleep(1000)
 
@@ -124,10 +131,25 @@ Public Class RunTests
             FrmsUnload()
 
             Assert.That(TestApps().Select(Function(p) p.Id), [Is].EqualTo({Other.Id}))
+            Assert.That(OwnPS.WaitForExit(5000), [Is].True)
+            Assert.That(OtherPS.HasExited, [Is].False)
             Assert.That(Directory.Exists(SetSGPath), [Is].False)
         Finally
             SetSGPath = Saved
+            If Not OtherPS.HasExited Then OtherPS.Kill()
         End Try
+    End Sub
+
+    'The ps interface runs a script from its folder: cd "folder" then ./"script" (Mono's Shell
+    'splits the quotes off as a Unix shell does).
+    <Test>
+    Public Sub Run_WithThePsInterface_RunsTheScriptWhoseNameHoldsASpace()
+        File.Delete(Environment.GetEnvironmentVariable("HOME") & "/stubs.log")
+        Regstrn_API_NetFramework.AppShellStartupRev1(True, "C:\My Scripts\my go.ps1", "", "ps", AppWinStyle.Hide)
+        System.Threading.Thread.Sleep(1500)
+        Dim Log As String = File.ReadAllText(Environment.GetEnvironmentVariable("HOME") & "/stubs.log")
+        Assert.That(Log, Does.Contain("-command cd c:\'my scripts'"))
+        Assert.That(Log, Does.Contain("./my go.ps1"))
     End Sub
 
     'Setting 2, setting 3, and the program path and arguments that Run takes from them.

@@ -27,6 +27,25 @@ Public Class StartTests
         End Try
     End Sub
 
+    'An icon file (setting 1) that holds no icon leaves the default icon, and the window shows.
+    <Test>
+    Public Sub Start_WithAnIconFileThatIsNoIcon_StillShowsTheWindow()
+        Dim Saved() As String = File.ReadAllLines(Config)
+        Dim Lines() As String = CType(Saved.Clone(), String())
+        File.WriteAllText(RunDir & "/not-an-icon.ico", "text")
+        Lines(1) = RunDir & "/not-an-icon.ico"
+        File.WriteAllLines(Config, Lines)
+        ResetTempFolder()
+        StartProgram("AppRegstn.exe", "AppExtension0").WaitForExit()
+        Try
+            StartProgram("AppExtsn.exe", "AESGHTUYWMYZOQUSTUVSTXVZX")
+            Assert.That(WindowShown("30 Days Left In Trial - Application Extension - Add On", 120), [Is].True)
+        Finally
+            File.WriteAllLines(Config, Saved)
+            StopProgram("AppExtsn.exe")
+        End Try
+    End Sub
+
     'Each case changes the install folder's AppConfig.dat (line, new text) and expects that title.
     <TestCase(-1, "", "App Load Error", Description:="fewer than 54 records")>
     <TestCase(2, "C:\Tools\tool.txt", "Config.dat Load Error", Description:="unsupported program type")>
