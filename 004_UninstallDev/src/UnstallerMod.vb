@@ -10,8 +10,10 @@ Module UnstallerMod
 
 
     Sub Main()
+        On Error Resume Next
         If Command() <> "" Then
             RegApp = Command()
+            strMsgApp = RegApp
             ' Matching is by substring, so the order of these lines matters. "ClearAllEventLogs"
             ' also contains "All", and "RegSRSV" contains "RegSR". The later, longer match must
             ' come after the shorter one so that it overwrites it.
@@ -49,8 +51,8 @@ Module UnstallerMod
             If InStr(1, frmUninstall.AppList.Text, "RGB Dynamic Color Palette") >= 1 Then RegApp = "RGBDCPalette"
             If InStr(1, frmUninstall.AppList.Text, "SG Business Plan") >= 1 Then RegApp = "SGBPlan"
             If InStr(1, frmUninstall.AppList.Text, "Virus Threat Scan") >= 1 Then RegApp = "VTSCmd"
-            If InStr(1, frmUninstall.AppList.Text, "Visual Powershell Demo") >= 1 Then RegApp = "VisualPWSDemo"
-            If InStr(1, frmUninstall.AppList.Text, "Web Links") >= 1 Then RegApp = "WebLinks"
+            If InStr(1, frmUninstall.AppList.Text, "Visual Powershell Demo") >= 1 Then RegApp = "Visual Powershell Demo"
+            If InStr(1, frmUninstall.AppList.Text, "Web Links") >= 1 Then RegApp = "Web Links"
             ' strMsgApp holds the registry name. The later "All" checks rely on it, not on the
             ' display text.
             strMsgApp = RegApp
@@ -97,7 +99,7 @@ Module UnstallerMod
     ''' "All" deletes every subkey and then the parent.
     ''' </summary>
     Sub Uninstall()
-        If frmUninstall.AppList.Text = "All" Then
+        If strMsgApp = "All" Then
             DelRegKey(True, False, False)
         Else
             If strMsgApp <> "All" Then

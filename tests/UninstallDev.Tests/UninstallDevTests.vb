@@ -14,7 +14,7 @@ Public Class UninstallDevTests
     'own name stands for a key as Windows keeps it.
     Private Shared Sub AddTool(Tool As String)
         SetRegValue(Tool, Tool, "{496E7374616C6C6564497354727565}")
-        If Tool <> Tool.ToLower Then Process.Start("ln", "-sfn " & Tool.ToLower & " " & MelriBexDir & "/" & Tool).WaitForExit()
+        If Tool <> Tool.ToLower Then Process.Start("ln", "-sfn '" & Tool.ToLower & "' '" & MelriBexDir & "/" & Tool & "'").WaitForExit()
     End Sub
 
     'Leaves only the tools given, and a key of another program so that MelriBex itself stays.
@@ -88,9 +88,12 @@ Public Class UninstallDevTests
         Assert.That(App.WaitForExit(20000), [Is].True)
     End Sub
 
-    'The longer names stand after the shorter ones that they hold, so they are the ones taken.
+    'The longer names stand after the shorter ones that they hold, so they are the ones taken; the
+    'names with spaces are the tools' key names too.
     <TestCase("Registry Search & Removal Service", "RegSRSV", "RegSR")>
     <TestCase("Clear All Event Logs", "ClearAllEventLogs", "RegSR")>
+    <TestCase("Web Links", "Web Links", "RegSR")>
+    <TestCase("Visual Powershell Demo", "Visual Powershell Demo", "RegSR")>
     Public Sub Window_TakesTheToolOfTheTypedName(Typed As String, Removed As String, Kept As String)
         SetTools(Removed, Kept)
         StartWindow()
@@ -117,6 +120,32 @@ Public Class UninstallDevTests
         Assert.That(App.WaitForExit(20000), [Is].True)
         Assert.That(Installed("RegSRSV"), [Is].False)
         Assert.That(Installed("RegSR"), [Is].True)
+    End Sub
+
+    <Test>
+    Public Sub CommandLine_All_UninstallsEveryToolAndMelriBex()
+        SetTools()
+        SetRegValue("RegSR", "RegSR", "")
+        Dim Done As Process = AnswerDialog("Uninstall Complete")
+
+        Dim App As Process = StartProgram("UninstallDev.exe", "All")
+
+        AssertAnswered(Done, "Uninstall Complete")
+        Assert.That(App.WaitForExit(20000), [Is].True)
+        Assert.That(Directory.Exists(MelriBexDir), [Is].False)
+    End Sub
+
+    <Test>
+    Public Sub CommandLine_SaysSoWhenTheToolKeyCantBeDeleted()
+        SetTools("SGBPlan")
+        SetRegValue("SGBPlan\Options", "x", "")
+        Dim Failed As Process = AnswerDialog("Uninstall Not Completed")
+
+        Dim App As Process = StartProgram("UninstallDev.exe", "SGBPlan")
+
+        AssertAnswered(Failed, "Uninstall Not Completed")
+        Assert.That(App.WaitForExit(20000), [Is].True)
+        Assert.That(Installed("SGBPlan"), [Is].True)
     End Sub
 
     <Test>
