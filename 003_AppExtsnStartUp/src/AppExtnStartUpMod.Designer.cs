@@ -36,7 +36,7 @@ namespace AppExtsnStartUp
                     {
                         System.IO.File.Delete(filePath);
                     }
-                    System.IO.Directory.Delete(strTmpFld);
+                    System.IO.Directory.Delete(strTmpFld, true);
                 }
 
                 TransferFiles(Interaction.Command(), "MelriBex", AppFolderFlag: true);
@@ -64,7 +64,7 @@ namespace AppExtsnStartUp
             else
             {
                 fldrspec = @"C:\users\" + Environment.UserName + @"\AppData\Local\" + fldrspec + strFileName;
-                if (System.IO.Directory.Exists(fldrspec)) System.IO.Directory.Delete(fldrspec);
+                if (System.IO.Directory.Exists(fldrspec)) System.IO.Directory.Delete(fldrspec, true);
                 return null;
             }
             strTmpFld = fldrspec + @"\AppConfig.tmp";

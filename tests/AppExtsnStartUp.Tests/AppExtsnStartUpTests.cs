@@ -49,6 +49,12 @@ namespace AppExtsnStartUp.Tests
             string literal = RunDir + @"/C:\users\" + Environment.UserName + @"\AppData\Local\MelriBex";
             Process.Start("rm", "-rf '" + literal + "' '" + literal + @"\AppConfig.tmp'").WaitForExit();
             Process.Start("ln", "-sf '" + literal + @"\AppConfig.tmp' '" + TempDir + "/AppConfig.tmp'").WaitForExit();
+            // The folder's copy in the virtual store, which the start removes first; Mono finds it
+            // under its literal Windows name and deletes it under the mapped one.
+            string store = RunDir + "/C:/users/" + Environment.UserName + "/AppData/Local/VirtualStore/Program Files/config-two";
+            Directory.CreateDirectory(store);
+            File.WriteAllText(store + "/AppConfig.dat", "");
+            Process.Start("ln", "-sfn '" + store + "' '" + RunDir + @"/C:\users\" + Environment.UserName + @"\AppData\Local\VirtualStore\Program Files\config-two'").WaitForExit();
             Run("AppRegstn.exe", "AppExtension0").WaitForExit();
             try
             {
@@ -57,6 +63,7 @@ namespace AppExtsnStartUp.Tests
                 Process shown = Process.Start("sh", "-c \"timeout 120 xdotool search --onlyvisible --sync --name '^30 Days Left In Trial - Second Config - Add On$'\"");
                 shown.WaitForExit();
                 Assert.That(shown.ExitCode, Is.EqualTo(0), "no window with the folder's caption");
+                Assert.That(Directory.Exists(store), Is.False);
             }
             finally
             {
