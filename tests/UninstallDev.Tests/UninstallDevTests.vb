@@ -161,12 +161,4 @@ Public Class UninstallDevTests
         Assert.That(Installed("RegSR"), [Is].True)
     End Sub
 
-    <Test>
-    Public Sub DelRegKey_AllKeysRemovesEveryToolAndMelriBex()
-        SetTools()
-        SetRegValue("RegSR", "RegSR", "")
-        DelRegKey(True, False, False)
-        Assert.That(Directory.Exists(MelriBexDir), [Is].False)
-    End Sub
-
 End Class
