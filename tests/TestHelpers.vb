@@ -22,11 +22,17 @@ Module TestHelpers
         Process.Start("pkill", "-f " & Exe).WaitForExit()
     End Sub
 
+    'Shell lines that wait up to the seconds for a window of this title and leave its id in w. The
+    'search is repeated, because xdotool ends with BadWindow when a window closes while it looks.
+    Function WaitForWindow(Title As String, Seconds As Integer) As String
+        Return "t=" & Seconds * 5 & "; until w=$(xdotool search --onlyvisible --name '^" & Title & "$' 2>/dev/null | head -1); " &
+               "[ ${w:-0} -gt 0 ] || [ $t -eq 0 ]; do t=$((t - 1)); sleep 0.2; done; [ ${w:-0} -gt 0 ]"
+    End Function
+
     'Waits for a window of this title and answers it with the key (Return takes the default
     'button). The process ends with 0 once it has answered, and with 1 when no such window came.
     Function AnswerDialog(Title As String, Optional Key As String = "Return", Optional Seconds As Integer = 30) As Process
-        Return Process.Start("sh", "-c ""w=$(timeout " & Seconds & " xdotool search --onlyvisible --sync --name '^" & Title &
-                             "$' | head -1) && sleep 0.5 && xdotool windowfocus --sync $w key " & Key & """")
+        Return Process.Start("sh", "-c """ & WaitForWindow(Title, Seconds) & " && sleep 0.5 && timeout 10 xdotool windowfocus --sync $w key " & Key & """")
     End Function
 
     Sub AssertAnswered(Dialog As Process, Title As String)
@@ -36,7 +42,7 @@ Module TestHelpers
 
     'True when a window of this title shows within the seconds.
     Function WindowShown(Title As String, Seconds As Integer) As Boolean
-        Dim p As Process = Process.Start("sh", "-c ""timeout " & Seconds & " xdotool search --onlyvisible --sync --name '^" & Title & "$' >/dev/null""")
+        Dim p As Process = Process.Start("sh", "-c """ & WaitForWindow(Title, Seconds) & """")
         p.WaitForExit()
         Return p.ExitCode = 0
     End Function

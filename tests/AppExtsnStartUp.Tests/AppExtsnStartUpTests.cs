@@ -14,11 +14,18 @@ namespace AppExtsnStartUp.Tests
         static readonly string RunDir = Environment.GetEnvironmentVariable("RUN");
         static readonly string TempDir = RunDir + "/C:/users/" + Environment.UserName + "/AppData/Local/MelriBex";
 
+        // Shell lines that wait up to the seconds for a window of this title and leave its id in w (the
+        // search is repeated, because xdotool ends with BadWindow when a window closes while it looks).
+        static string WaitForWindow(string title, int seconds)
+        {
+            return "t=" + seconds * 5 + "; until w=$(xdotool search --onlyvisible --name '^" + title + "$' 2>/dev/null | head -1); " +
+                "[ ${w:-0} -gt 0 ] || [ $t -eq 0 ]; do t=$((t - 1)); sleep 0.2; done; [ ${w:-0} -gt 0 ]";
+        }
+
         // Answers the message box of this title with Return once it shows (xdotool, under Xvfb).
         static Process AnswerDialog(string title)
         {
-            return Process.Start("sh", "-c \"w=$(timeout 30 xdotool search --onlyvisible --sync --name '^" + title +
-                "$' | head -1) && sleep 0.5 && xdotool windowfocus --sync $w key Return\"");
+            return Process.Start("sh", "-c \"" + WaitForWindow(title, 30) + " && sleep 0.5 && timeout 10 xdotool windowfocus --sync $w key Return\"");
         }
 
         static string ConfigFolder(string name, string config)
@@ -60,7 +67,7 @@ namespace AppExtsnStartUp.Tests
             {
                 Run("AppExtsnStartUp.exe", folder.Replace(@"\", @"\\")).WaitForExit();
 
-                Process shown = Process.Start("sh", "-c \"timeout 120 xdotool search --onlyvisible --sync --name '^30 Days Left In Trial - Second Config - Add On$'\"");
+                Process shown = Process.Start("sh", "-c \"" + WaitForWindow("30 Days Left In Trial - Second Config - Add On", 120) + "\"");
                 shown.WaitForExit();
                 Assert.That(shown.ExitCode, Is.EqualTo(0), "no window with the folder's caption");
                 Assert.That(Directory.Exists(store), Is.False);

@@ -40,7 +40,7 @@ Public Class UninstallDevTests
     End Sub
 
     Private Shared Sub ClickButton(Title As String)
-        XDo("sleep 1; xdotool search --onlyvisible --name '^" & Title & "$' | head -1 | xargs -I{} xdotool mousemove --window {} 10 10 click 1")
+        XDo("sleep 1; " & WaitForWindow(Title, 5) & " && xdotool mousemove --window $w 10 10 click 1")
     End Sub
 
     Private Shared Function StartWindow() As Process
@@ -98,7 +98,7 @@ Public Class UninstallDevTests
         SetTools(Removed, Kept)
         StartWindow()
 
-        XDo("xdotool search --onlyvisible --name '^MelriBex Uninstall$' | head -1 | xargs -I{} xdotool windowfocus --sync {} key ctrl+a BackSpace type '" & Typed & "'")
+        XDo(WaitForWindow("MelriBex Uninstall", 5) & " && xdotool windowfocus --sync $w key ctrl+a BackSpace type '" & Typed & "'")
         Dim Confirm As Process = AnswerDialog("Confirm Uninstall")
         Dim Done As Process = AnswerDialog("Uninstall Complete")
         ClickButton("&Uninstall")
