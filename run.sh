@@ -33,9 +33,9 @@ install)
     build
     mkdir -p "$App/Docs" "$App/SGPSApps" "$R/C:/users/$(id -un)/AppData/Local/MelriBex" "$R/home"
     cd "$R"
-    for p in 001_AppReg 002_AppExtensionDev 003_AppExtsnStartUp 004_UninstallDev; do cp "$top/$p/src/bin/Debug/"*.exe "$top/$p/src/bin/Debug/"*.dll "$App/" 2>/dev/null || true; done
-    cp "$top/002_AppExtensionDev/src/Template/AppConfig.dat" "$App/"
-    cp "$top/002_AppExtensionDev/src/Docs/"* "$App/Docs/"
+    for p in AppReg AppExtensionDev AppExtsnStartUp UninstallDev; do cp "$top/$p/src/bin/Debug/"*.exe "$top/$p/src/bin/Debug/"*.dll "$App/" 2>/dev/null || true; done
+    cp "$top/AppExtensionDev/src/Template/AppConfig.dat" "$App/"
+    cp "$top/AppExtensionDev/src/Docs/"* "$App/Docs/"
     ln -sf AppRegstn.exe "$App/AppRegstn.exe "
     # Mono looks for AppExtsn's libraries in the run folder, its start path being a Windows one.
     ln -sf "C:/Program Files/MelriBex/AppExtension/WmiStandIn.dll" "$R/"
