@@ -1,16 +1,13 @@
 using Microsoft.VisualBasic;
-using Microsoft.VisualBasic.CompilerServices;
 using System;
-using System.CodeDom.Compiler;
 using System.IO;
 using System.Reflection;
 
 namespace AppExtsnStartUp
 {
-    [StandardModule()]
     internal static class AppExtnStartUpMod
     {
-        static object AppPath;
+        static string AppPath;
         static bool NoFilePathFlag;
         /// <summary>
         /// Main entry point for the application.
@@ -18,7 +15,7 @@ namespace AppExtsnStartUp
         [STAThread()]
         public static void Main()
         {
-            if (Operators.CompareString(Interaction.Command(), "", false) == 0)
+            if (Interaction.Command() == "")
             {
             strMsg = "Can't find configuration file path." + "\n" +
             "Check File Path & Try Again.";
@@ -43,10 +40,10 @@ namespace AppExtsnStartUp
                 if (NoFilePathFlag) return;
                 AppPath = Strings.Trim(Strings.Mid(
                     Assembly.GetEntryAssembly().Location, 1,
-                    checked(Strings.InStrRev(Assembly.GetEntryAssembly().Location, @"\", -1, Microsoft.VisualBasic.CompareMethod.Text) - 1)));
+                    Strings.InStrRev(Assembly.GetEntryAssembly().Location, @"\", -1, Microsoft.VisualBasic.CompareMethod.Text) - 1));
                 strCMD = " \"AESGHTUYWMYZOQUSTUVSTXVZX\"";
-                AppPath = Operators.ConcatenateObject(AppPath, @"\AppExtsn.exe");
-                Interaction.Shell(Conversions.ToString(Operators.ConcatenateObject(Operators.ConcatenateObject(Operators.ConcatenateObject(Operators.ConcatenateObject('"', AppPath), '"'), ' '), strCMD)), Microsoft.VisualBasic.AppWinStyle.NormalFocus, false, -1);
+                AppPath = AppPath + @"\AppExtsn.exe";
+                Interaction.Shell("\"" + AppPath + "\" " + strCMD, Microsoft.VisualBasic.AppWinStyle.NormalFocus, false, -1);
             }
         }
 
