@@ -50,9 +50,9 @@ namespace AppExtsnStartUp
         public static string TransferFiles(string AppPath, string fldrspec, bool AppFolderFlag)
         {
             FileInfo fi;
-            string strTmpFld = "";
-            string strFileName = Strings.Mid(AppPath, Strings.InStrRev(AppPath, @"\", -1, Microsoft.VisualBasic.CompareMethod.Text), Strings.Len(AppPath));
-            string strCmtPath = AppPath + @"\AppConfig.dat";
+            string strTmpFile = "";
+            string NoAppFldr = Strings.Mid(AppPath, Strings.InStrRev(AppPath, @"\", -1, Microsoft.VisualBasic.CompareMethod.Text), Strings.Len(AppPath));
+            string CopySourceFile = AppPath + @"\AppConfig.dat";
             if (AppFolderFlag)
             {
                 fldrspec = @"C:\users\" + Environment.UserName + @"\AppData\Local\" + fldrspec;
@@ -60,15 +60,15 @@ namespace AppExtsnStartUp
             }
             else
             {
-                fldrspec = @"C:\users\" + Environment.UserName + @"\AppData\Local\" + fldrspec + strFileName;
+                fldrspec = @"C:\users\" + Environment.UserName + @"\AppData\Local\" + fldrspec + NoAppFldr;
                 if (System.IO.Directory.Exists(fldrspec)) System.IO.Directory.Delete(fldrspec, true);
                 return null;
             }
-            strTmpFld = fldrspec + @"\AppConfig.tmp";
-            fi = new FileInfo(strTmpFld);
+            strTmpFile = fldrspec + @"\AppConfig.tmp";
+            fi = new FileInfo(strTmpFile);
             if (!fi.Exists & System.IO.Directory.Exists(fldrspec))
             {
-                var SourceFile = new FileInfo(strCmtPath);
+                var SourceFile = new FileInfo(CopySourceFile);
                 if (AppFolderFlag)
                     try
                     {
@@ -82,7 +82,7 @@ namespace AppExtsnStartUp
                         Interaction.MsgBox(strMsg, MsgBoxStyle.Critical, "Runtime Error");
                     }
             }
-            return strTmpFld;
+            return strTmpFile;
         }
         static string strCMD;
         static string strMsg;
