@@ -1795,7 +1795,7 @@ Line1:
     ''' Worked example: "C:\My Apps\x.ps1" becomes "C:\'My Apps\x.ps1'". The text before the first
     ''' space gets a quote after its last backslash, and a closing quote is added at the end. VB
     ''' Replace with a start position returns only the text from that position onward, which is why
-    ''' param1 is cut back and joined again.
+    ''' strShort is cut back and joined again.
     ''' </summary>
     Public Function CheckObjShellspaces(strChk) As Object
         ' This procedure will evaluate object path strings with
@@ -1803,19 +1803,19 @@ Line1:
         ' following spaced branch and return a new path string.
 
         'Add arguments to path string if any.
-        Dim param0 As Object = Mid(strChk, InStr(1, strChk, " "), strChk.Length) & "'"
+        Dim strRest As String = Mid(strChk, InStr(1, strChk, " "), strChk.Length) & "'"
 
         'Get application extension path.
-        Dim param1 As Object = Left(strChk, InStr(1, strChk, " "))
+        Dim strShort As String = Left(strChk, InStr(1, strChk, " "))
 
         'Replace last backslash in file name with backslash and single quotes
-        Dim param2 As Object = Replace(param1, "\", "\'", InStrRev(param1, "\", , CompareMethod.Text))
+        Dim strFolder As String = Replace(strShort, "\", "\'", InStrRev(strShort, "\", , CompareMethod.Text))
 
         'Reset target path string.
-        param1 = Left(param1, InStrRev(param1, "\", , CompareMethod.Text) - 1)
+        strShort = Left(strShort, InStrRev(strShort, "\", , CompareMethod.Text) - 1)
 
         'Add single quote string to return new string.
-        Return param1 & Trim(param2) & param0
+        Return strShort & Trim(strFolder) & strRest
     End Function
 
     Public Sub GetActiveProcess(GetSaveFile As String)

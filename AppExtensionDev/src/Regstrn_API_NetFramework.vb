@@ -38,7 +38,7 @@ Module Regstrn_API_NetFramework
 
         On Error Resume Next
 
-        Dim cnsBiz As String = Nothing
+        Dim cnsLine As String = Nothing
         Dim aTyp(2) As Boolean 'Check for special arguments
         Dim strCmd As String = ""
 
@@ -56,14 +56,14 @@ Module Regstrn_API_NetFramework
 
         If cCmd.ToLower = "cmd" Then                           ' Cmd Console if cCmd = "cmd"
 
-            If myArgs <> "" Then cnsBiz = " " & myArgs         '  cmd - Console Parameters defined.
+            If myArgs <> "" Then cnsLine = " " & myArgs        '  cmd - Console Parameters defined.
             '                                                  '  cmd - AppFlag: True = Cmd Shell, False = App Shell
             If AppFlag Then
                 If myArgs <> "" Then
                     If InStr(AppPath.ToLower(), "notepad") > 0 Then
                         System.Diagnostics.Process.Start(myArgs)
                     Else
-                        Shell(ChrW(34) & AppPath & ChrW(34) & cnsBiz, cHide, False, -1)
+                        Shell(ChrW(34) & AppPath & ChrW(34) & cnsLine, cHide, False, -1)
                     End If
                 Else
                     If InStr(AppPath.ToLower(), "notepad") > 0 Then
@@ -114,11 +114,11 @@ Module Regstrn_API_NetFramework
                 AppPath = "cd " & """" & AppPath.ToLower & """" & vbCr & "./" & strExpression1
 
                 If InStr(1, strCmd.ToLower, "-noexit") > 0 Then
-                    cnsBiz = "C:\Windows\system32\WindowsPowerShell\v1.0\powershell.exe -sta -noProfile -NonInteractive  -nologo -ExecutionPolicy Bypass -NoExit -Command " & AppPath
+                    cnsLine = "C:\Windows\system32\WindowsPowerShell\v1.0\powershell.exe -sta -noProfile -NonInteractive  -nologo -ExecutionPolicy Bypass -NoExit -Command " & AppPath
                 Else
-                    cnsBiz = "C:\Windows\System32\WindowsPowerShell\v1.0\powershell.exe -sta -noProfile -NonInteractive  -nologo -ExecutionPolicy Unrestricted -command " & AppPath
+                    cnsLine = "C:\Windows\System32\WindowsPowerShell\v1.0\powershell.exe -sta -noProfile -NonInteractive  -nologo -ExecutionPolicy Unrestricted -command " & AppPath
                 End If
-                PSProcIds.Add(Shell(cnsBiz, cHide, False, -1))
+                PSProcIds.Add(Shell(cnsLine, cHide, False, -1))
             End If
             '
         Else
@@ -286,14 +286,14 @@ Module Regstrn_API_NetFramework
     End Sub
 
     Public Function CheckObjShellspaces(ByVal strChk As String) As String
-        Dim strCstBox As String
+        Dim strRest As String
 
         ' Check if a space exists in the path.  If a space exists: add quotes ' and double quotes "".
         ' Add escape char single quote ' and double quotes ""
-        strCstBox = Mid(strChk, InStr(1, strChk, " "), strChk.Length) & "'"
+        strRest = Mid(strChk, InStr(1, strChk, " "), strChk.Length) & "'"
         Dim strShort As String = Left(strChk, InStr(1, strChk, " "))
         Dim strFolder As String = Replace(strShort, "\", "\'", InStrRev(strShort, "\", -1, vbTextCompare) - 0)
-        strChk = Left(strShort, InStrRev(strShort, "\", -1, vbTextCompare) - 1) & Trim(strFolder) & strCstBox
+        strChk = Left(strShort, InStrRev(strShort, "\", -1, vbTextCompare) - 1) & Trim(strFolder) & strRest
         CheckObjShellspaces = strChk
 
     End Function
