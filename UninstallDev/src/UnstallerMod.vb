@@ -137,20 +137,19 @@ Module UnstallerMod
         Dim RegKey, RegKeySub As String
         Dim RegKeyFlag, Cnt As Integer
         Dim rkBase As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.CurrentUser, Microsoft.Win32.RegistryView.Registry64)
-        Dim rkBase2 As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.CurrentUser, Microsoft.Win32.RegistryView.Registry64)
-        Dim rkBase3 As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.CurrentUser, Microsoft.Win32.RegistryView.Registry64)
+        Dim rkRegKey As Microsoft.Win32.RegistryKey
+        Dim rkMelriBex As Microsoft.Win32.RegistryKey
         If AllKeysFlag = False Then
             RegKey = "Software\MelriBex\" & RegApp
         Else
             RegKey = "Software\MelriBex"
         End If
         If rkBase Is Nothing Then Return
-        rkBase = Microsoft.Win32.RegistryKey.OpenBaseKey(Microsoft.Win32.RegistryHive.CurrentUser, Microsoft.Win32.RegistryView.Registry64)
         ' The opened key decides the path. If it is missing, this is cleanup after a delete; if
         ' present, its subkeys are walked.
-        rkBase2 = rkBase.OpenSubKey(RegKey)
-        rkBase3 = rkBase.OpenSubKey("Software\MelriBex")
-        If rkBase2 Is Nothing Then
+        rkRegKey = rkBase.OpenSubKey(RegKey)
+        rkMelriBex = rkBase.OpenSubKey("Software\MelriBex")
+        If rkRegKey Is Nothing Then
             If ComboListFlag = False Then
                 Cnt = frmUninstall.AppList.Items.Count
                 If Cnt = 0 Then
@@ -158,7 +157,7 @@ Module UnstallerMod
                     frmUninstall.BtnUninstall.Enabled = False
                 Else
                     ' No tool subkeys are left, so the MelriBex key itself is deleted.
-                    If Int(rkBase3.SubKeyCount.ToString) = 0 Then
+                    If rkMelriBex.SubKeyCount = 0 Then
                         My.Computer.Registry.CurrentUser.DeleteSubKey("SOFTWARE\MelriBex")
                     End If
                 End If
@@ -167,7 +166,7 @@ Module UnstallerMod
             RegKeyFlag = 0
             ' GetSubKeyNames returns an array, so deleting subkeys inside this loop does not
             ' disturb the iteration.
-            For Each RegKeySub In rkBase2.GetSubKeyNames
+            For Each RegKeySub In rkRegKey.GetSubKeyNames
                 If AllKeysFlag = True And CheckReg = False And ComboListFlag = False Then
                     My.Computer.Registry.CurrentUser.DeleteSubKey("SOFTWARE\MelriBex\" & RegKeySub)
                 End If
@@ -203,7 +202,7 @@ Module UnstallerMod
             Else
                 ' All subkeys were removed in the loop above, so the parent can be deleted once
                 ' AllKeysFlag is set.
-                If Int(rkBase3.SubKeyCount.ToString) = 0 Or AllKeysFlag = True Or (RegKeyFlag = 0 And NoRegFlag = False) Then
+                If rkMelriBex.SubKeyCount = 0 Or AllKeysFlag = True Or (RegKeyFlag = 0 And NoRegFlag = False) Then
                     My.Computer.Registry.CurrentUser.DeleteSubKey("SOFTWARE\MelriBex")
                 End If
             End If
