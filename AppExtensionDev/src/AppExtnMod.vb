@@ -558,7 +558,7 @@ Line1:
         If Not GetSaveFilePath.pFileReturned Then
             'Creates config file array to hold config data.
 
-            ReDim ConfigProps(53)
+            ReDim ConfigProps(FileStrCnt)
             For g = 0 To UBound(ConfigProps)
                 If g = 2 Then ConfigProps(g) = 0
                 If Not g = 2 Then ConfigProps(g) = "default"
